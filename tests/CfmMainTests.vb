@@ -23,6 +23,31 @@ Public Class CfmMainTests
     End While
   End Sub
 
+  ''' <summary>
+  ''' Runs xdotool, e.g. to right-click a control at its place on the screen.
+  ''' </summary>
+  Private Shared Sub Xdotool(vArgs As String)
+    Process.Start("xdotool", vArgs).WaitForExit()
+  End Sub
+
+  Private Shared Function At(c As Control) As String
+    Dim p As Drawing.Point = c.PointToScreen(New Drawing.Point(c.Width \ 2, c.Height \ 2))
+    Return " mousemove " & p.X & " " & p.Y
+  End Function
+
+  ''' <summary>
+  ''' Pumps the form's messages until the condition holds, for 3 seconds at most.
+  ''' </summary>
+  Private Shared Function PumpUntil(vCondition As Func(Of Boolean)) As Boolean
+    Dim vLimit As Date = Now.AddSeconds(3)
+    Do
+      Application.DoEvents()
+      If vCondition() Then Return True
+      Threading.Thread.Sleep(20)
+    Loop While Now < vLimit
+    Return False
+  End Function
+
   Private Shared Function ShownForm() As CfmMain
     Dim f As New CfmMain()
     f.Show()
@@ -79,6 +104,110 @@ Public Class CfmMainTests
       Assert.False(Clipboard.ContainsText())
       Assert.Equal(0, f.ClbOut.Items.Count)
     End Using
+  End Sub
+
+  <Fact>
+  Public Sub AutomaticModeConvertsEachCopyInBothDirections()
+    Dim f As CfmMain = ShownForm()
+    Try
+      f.CrbFull.PerformClick()
+      Assert.True(f.CcbAutoReplace.Visible)
+      Assert.False(f.lblMsg.Visible)
+      Assert.False(f.CbtFull.Enabled)
+      Assert.Equal(Drawing.Color.Yellow, f.CbtFull.BackColor)
+      Xsel("简体中文 汉字 发展")
+      Assert.True(PumpUntil(Function() Clipboard.GetText() = "簡體中文 漢字 發展"))
+      f.CrbSim.PerformClick()
+      Assert.True(f.CbtFull.Enabled)
+      Assert.False(f.CbtSim.Enabled)
+      ' With the box checked the conversion ends in a paste.
+      Xdotool(At(f.CcbAutoReplace) & " click 1")
+      Assert.True(PumpUntil(Function() f.CcbAutoReplace.Checked))
+      Xsel("漢字 發展 臺灣")
+      Assert.True(PumpUntil(Function() Clipboard.GetText() = "汉字 发展 台湾"))
+    Finally
+      f.Close()
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub HoveringAButtonUnchecksTheAutoReplaceBoxUntilLeft()
+    Dim f As CfmMain = ShownForm()
+    Try
+      f.CrbFull.PerformClick()
+      Xdotool(At(f.CcbAutoReplace) & " click 1")
+      Assert.True(PumpUntil(Function() f.CcbAutoReplace.Checked))
+      Xdotool(At(f.CbtSim))
+      Assert.True(PumpUntil(Function() Not f.CcbAutoReplace.Checked))
+      Xdotool(At(f.CcbAutoReplace))
+      Assert.True(PumpUntil(Function() f.CcbAutoReplace.Checked))
+    Finally
+      f.Close()
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub BackToManualStopsTheConversion()
+    Dim f As CfmMain = ShownForm()
+    Try
+      f.CrbSim.PerformClick()
+      f.CrbMan.PerformClick()
+      Assert.True(f.lblMsg.Visible)
+      Assert.False(f.CcbAutoReplace.Visible)
+      Assert.True(f.CbtSim.Enabled)
+      Xsel("漢字 發展")
+      Assert.False(PumpUntil(Function() Clipboard.GetText() <> "漢字 發展"))
+    Finally
+      f.Close()
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub ClosingLeavesTheViewerChain()
+    Dim f As CfmMain = ShownForm()
+    f.CrbFull.PerformClick()
+    f.Close()
+    ' A later viewer is then the first in the chain, with no next viewer to pass notices to.
+    Dim f2 As CfmMain = ShownForm()
+    Try
+      f2.CrbFull.PerformClick()
+      Assert.Equal(IntPtr.Zero, CType(GetType(CfmMain).GetField("ClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f2), IntPtr))
+    Finally
+      f2.Close()
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub RightClickOnManualTogglesTheWidthAtTheSetScale()
+    Dim vSetting As String = GetSetting("Obritro", "TextHK", "UseMyScale", 0)
+    Dim f As CfmMain = ShownForm()
+    Try
+      Dim RightClick = Function(vKey As String) As Integer
+                         Dim vWidth As Integer = f.Width
+                         Xdotool("windowfocus --sync " & f.Handle.ToInt64() & At(f.CrbMan) & If(vKey = "", "", " keydown " & vKey) & " click 3")
+                         PumpUntil(Function() f.Width <> vWidth)
+                         ' Released only once the click is handled: Mono reads the key state as the events come in.
+                         If vKey <> "" Then Xdotool("keyup " & vKey)
+                         Return f.Width
+                       End Function
+      SaveSetting("Obritro", "TextHK", "UseMyScale", 0)
+      Assert.Equal(700, RightClick(""))
+      Assert.Equal(184, RightClick(""))
+      ' Ctrl: 0 -> 2, scale 1.25, same narrow/wide state.
+      Assert.Equal(230, RightClick("ctrl"))
+      Assert.Equal("2", GetSetting("Obritro", "TextHK", "UseMyScale"))
+      Assert.Equal(875, RightClick(""))
+      ' Ctrl again: back to 0.
+      Assert.Equal(700, RightClick("ctrl"))
+      ' Shift: 0 -> 1, the screen's physical over logical height, 1 on an X screen.
+      RightClick("shift")
+      Assert.Equal("1", GetSetting("Obritro", "TextHK", "UseMyScale"))
+      Assert.Equal(700, f.Width)
+      Assert.Equal(184, RightClick(""))
+    Finally
+      f.Close()
+      SaveSetting("Obritro", "TextHK", "UseMyScale", vSetting)
+    End Try
   End Sub
 
 End Class
