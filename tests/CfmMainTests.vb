@@ -5,6 +5,18 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class CfmMainTests
+  Implements IDisposable
+
+  ' Each test starts unscaled (UseMyScale 0); the user's own setting comes back afterwards.
+  Private ReadOnly vSetting As String = GetSetting("Obritro", "TextHK", "UseMyScale", 0)
+
+  Public Sub New()
+    SaveSetting("Obritro", "TextHK", "UseMyScale", 0)
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    SaveSetting("Obritro", "TextHK", "UseMyScale", vSetting)
+  End Sub
 
   ''' <summary>
   ''' Copies text as another program does, with xsel; Nothing clears the clipboard.
@@ -179,7 +191,6 @@ Public Class CfmMainTests
 
   <Fact>
   Public Sub RightClickOnManualTogglesTheWidthAtTheSetScale()
-    Dim vSetting As String = GetSetting("Obritro", "TextHK", "UseMyScale", 0)
     Dim f As CfmMain = ShownForm()
     Try
       Dim RightClick = Function(vKey As String) As Integer
@@ -190,7 +201,6 @@ Public Class CfmMainTests
                          If vKey <> "" Then Xdotool("keyup " & vKey)
                          Return f.Width
                        End Function
-      SaveSetting("Obritro", "TextHK", "UseMyScale", 0)
       Assert.Equal(700, RightClick(""))
       Assert.Equal(184, RightClick(""))
       ' Ctrl: 0 -> 2, scale 1.25, same narrow/wide state.
@@ -206,7 +216,6 @@ Public Class CfmMainTests
       Assert.Equal(184, RightClick(""))
     Finally
       f.Close()
-      SaveSetting("Obritro", "TextHK", "UseMyScale", vSetting)
     End Try
   End Sub
 
