@@ -22,7 +22,7 @@ Public Class CfmMain
 
   Protected Overrides Sub WndProc(ByRef m As Message)
     ' Visible doubles as the "registered as clipboard viewer" flag; every notice is still passed
-    ' on to the next viewer in the chain.
+    ' on to the next viewer in the chain, that of our own SetText too (P_conv hides the box then).
     If CcbAutoReplace.Visible = True Then
       If m.Msg = WM_DRAWCLIPBOARD Then
         If CrbFull.Checked = True Then
@@ -30,11 +30,13 @@ Public Class CfmMain
         ElseIf CrbSim.Checked = True Then
           P_conv(False)
         End If
-        SendMessage(ClipBoardViewerHWnd, m.Msg, m.LParam, m.WParam)
+        SendMessage(ClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
       ElseIf m.Msg = WM_CHANGECBCHAIN Then
-        SendMessage(ClipBoardViewerHWnd, m.Msg, m.LParam, m.WParam)
-        ClipBoardViewerHWnd = m.LParam
+        SendMessage(ClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
+        If m.WParam = ClipBoardViewerHWnd Then ClipBoardViewerHWnd = m.LParam
       End If
+    ElseIf m.Msg = WM_DRAWCLIPBOARD Then
+      SendMessage(ClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
     End If
     MyBase.WndProc(m)
   End Sub
@@ -92,7 +94,7 @@ Public Class CfmMain
       Else
         vNew = StrConv(Clipboard.GetText, vbSimplifiedChinese, 2052)
       End If
-      ' Hiding the checkbox makes WndProc ignore the clipboard notice our own SetText raises,
+      ' Hiding the checkbox makes WndProc only pass on the clipboard notice our own SetText raises,
       ' which would otherwise convert again in an endless loop.
       CcbAutoReplace.Visible = False                         '防止之下, 清除剪貼板時, 不會一起被觸發先
       Clipboard.SetText(vNew)

@@ -190,6 +190,31 @@ Public Class CfmMainTests
   End Sub
 
   <Fact>
+  Public Sub ViewerKeepsItsNextViewerUntilThatOneLeaves()
+    Dim f1 As CfmMain = ShownForm()
+    Dim f2 As CfmMain = ShownForm()
+    Try
+      f1.CrbFull.PerformClick()
+      f2.CrbFull.PerformClick()
+      Dim NextOfF2 = Function() CType(GetType(CfmMain).GetField("ClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f2), IntPtr)
+      Assert.Equal(f1.Handle, NextOfF2())
+      ' WM_CHANGECBCHAIN, as Windows sends it: wParam the window that leaves, lParam the one after it.
+      Dim ChainChange = Sub(vRemoved As IntPtr, vAfter As IntPtr)
+                          GetType(CfmMain).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f2, {Message.Create(f2.Handle, &H30D, vRemoved, vAfter)})
+                        End Sub
+      ' A window further down leaves: f2 still passes notices to f1.
+      ChainChange(New IntPtr(&H1234), New IntPtr(&H5678))
+      Assert.Equal(f1.Handle, NextOfF2())
+      ' f1, the last, leaves: f2 has no next viewer then.
+      ChainChange(f1.Handle, IntPtr.Zero)
+      Assert.Equal(IntPtr.Zero, NextOfF2())
+    Finally
+      f2.Close()
+      f1.Close()
+    End Try
+  End Sub
+
+  <Fact>
   Public Sub RightClickOnManualTogglesTheWidthAtTheSetScale()
     Dim f As CfmMain = ShownForm()
     Try
