@@ -116,7 +116,7 @@ Public Class CfmMain
         End While
         System.Threading.Thread.Sleep(100)                    '確保原剪貼板文字, 已清除
         ' Pastes into whichever program has focus, replacing the copied selection there.
-        SendKeys.Send("^V")
+        SendKeys.Send("^v")
       End If
     End If
   End Sub

@@ -132,11 +132,21 @@ Public Class CfmMainTests
       f.CrbSim.PerformClick()
       Assert.True(f.CbtFull.Enabled)
       Assert.False(f.CbtSim.Enabled)
-      ' With the box checked the conversion ends in a paste.
+      ' With the box checked the conversion ends in a paste, a plain Ctrl+V, into the focused box.
       Xdotool(At(f.CcbAutoReplace) & " click 1")
       Assert.True(PumpUntil(Function() f.CcbAutoReplace.Checked))
+      Dim vTarget As New TextBox()
+      Dim vPaste As Keys
+      AddHandler vTarget.KeyDown, Sub(o, e) If e.KeyCode = Keys.V Then vPaste = e.KeyData
+      f.Controls.Add(vTarget)
+      ' Under Mono, SendKeys goes to the active window.
+      Xdotool("windowfocus --sync " & f.Handle.ToInt64())
+      PumpUntil(Function() Form.ActiveForm Is f)
+      vTarget.Focus()
       Xsel("漢字 發展 臺灣")
       Assert.True(PumpUntil(Function() Clipboard.GetText() = "汉字 发展 台湾"))
+      Assert.True(PumpUntil(Function() vTarget.Text = "汉字 发展 台湾"))
+      Assert.Equal(Keys.Control Or Keys.V, vPaste)
     Finally
       f.Close()
     End Try
