@@ -208,6 +208,7 @@ Public Class CfmMain
       Dim LogicalScreenHeight As Integer = GetDeviceCaps(desktop, cVERTRES)
       Dim PhysicalScreenHeight As Integer = GetDeviceCaps(desktop, cDESKTOPVERTRES)
       g.ReleaseHdc(desktop)
+      g.Dispose()
       ' Physical over logical height, e.g. 1080 / 864 = 1.25.
       Return PhysicalScreenHeight / LogicalScreenHeight
     End If
