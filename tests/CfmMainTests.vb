@@ -60,6 +60,13 @@ Public Class CfmMainTests
     Return False
   End Function
 
+  ''' <summary>
+  ''' The next viewer in the clipboard chain, as the form keeps it.
+  ''' </summary>
+  Private Shared Function NextViewerOf(f As CfmMain) As IntPtr
+    Return CType(GetType(CfmMain).GetField("ClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), IntPtr)
+  End Function
+
   Private Shared Function ShownForm() As CfmMain
     Dim f As New CfmMain()
     f.Show()
@@ -193,7 +200,7 @@ Public Class CfmMainTests
     Dim f2 As CfmMain = ShownForm()
     Try
       f2.CrbFull.PerformClick()
-      Assert.Equal(IntPtr.Zero, CType(GetType(CfmMain).GetField("ClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f2), IntPtr))
+      Assert.Equal(IntPtr.Zero, NextViewerOf(f2))
     Finally
       f2.Close()
     End Try
@@ -206,18 +213,17 @@ Public Class CfmMainTests
     Try
       f1.CrbFull.PerformClick()
       f2.CrbFull.PerformClick()
-      Dim NextOfF2 = Function() CType(GetType(CfmMain).GetField("ClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f2), IntPtr)
-      Assert.Equal(f1.Handle, NextOfF2())
+      Assert.Equal(f1.Handle, NextViewerOf(f2))
       ' WM_CHANGECBCHAIN, as Windows sends it: wParam the window that leaves, lParam the one after it.
       Dim ChainChange = Sub(vRemoved As IntPtr, vAfter As IntPtr)
                           GetType(CfmMain).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f2, {Message.Create(f2.Handle, &H30D, vRemoved, vAfter)})
                         End Sub
       ' A window further down leaves: f2 still passes notices to f1.
       ChainChange(New IntPtr(&H1234), New IntPtr(&H5678))
-      Assert.Equal(f1.Handle, NextOfF2())
+      Assert.Equal(f1.Handle, NextViewerOf(f2))
       ' f1, the last, leaves: f2 has no next viewer then.
       ChainChange(f1.Handle, IntPtr.Zero)
-      Assert.Equal(IntPtr.Zero, NextOfF2())
+      Assert.Equal(IntPtr.Zero, NextViewerOf(f2))
     Finally
       f2.Close()
       f1.Close()
