@@ -6,7 +6,7 @@ Public Class CfmMain
   Private Const cDESKTOPVERTRES = 117
   Private Const WM_DRAWCLIPBOARD As Integer = &H308
   Private Const WM_CHANGECBCHAIN As Integer = &H30D
-  Private ClipBoardViewerHWnd As IntPtr
+  Private NextClipBoardViewerHWnd As IntPtr
   Private vAutoReplace As Boolean
 
   Private Declare Function GetDeviceCaps Lib "gdi32" (ByVal hdc As Integer, ByVal nIndex As Integer) As Integer
@@ -30,13 +30,13 @@ Public Class CfmMain
         ElseIf CrbSim.Checked = True Then
           P_conv(False)
         End If
-        SendMessage(ClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
+        SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
       ElseIf m.Msg = WM_CHANGECBCHAIN Then
-        SendMessage(ClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
-        If m.WParam = ClipBoardViewerHWnd Then ClipBoardViewerHWnd = m.LParam
+        SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
+        If m.WParam = NextClipBoardViewerHWnd Then NextClipBoardViewerHWnd = m.LParam
       End If
     ElseIf m.Msg = WM_DRAWCLIPBOARD Then
-      SendMessage(ClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
+      SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
     End If
     MyBase.WndProc(m)
   End Sub
@@ -47,7 +47,7 @@ Public Class CfmMain
     CrbMan.Checked = True
     lblMsg.Visible = True
     CcbAutoReplace.Visible = False
-    ClipBoardViewerHWnd = IntPtr.Zero
+    NextClipBoardViewerHWnd = IntPtr.Zero
     ToolTip.SetToolTip(CrbMan, "右按這裡, 以顯示轉換後的文字")
     ToolTip.SetToolTip(CrbFull, "當在其他程式複製文字後, 會馬上自動把轉換後的文字存回剪貼薄上")
     ToolTip.SetToolTip(CrbSim, "當在其他程式複製文字後, 會馬上自動把轉換後的文字存回剪貼薄上")
@@ -57,8 +57,8 @@ Public Class CfmMain
   End Sub
 
   Private Sub CfmMain_Closed(sender As Object, e As System.EventArgs) Handles MyBase.Closed
-    ChangeClipboardChain(Handle, ClipBoardViewerHWnd)
-    ClipBoardViewerHWnd = IntPtr.Zero
+    ChangeClipboardChain(Handle, NextClipBoardViewerHWnd)
+    NextClipBoardViewerHWnd = IntPtr.Zero
   End Sub
 
   Private Sub CcbAutoReplace_Click(sender As System.Object, e As System.EventArgs) Handles CcbAutoReplace.Click
@@ -134,15 +134,15 @@ Public Class CfmMain
       CrbFull.BackColor = DefaultBackColor
       CrbSim.BackColor = DefaultBackColor
       ' Leave the viewer chain so automatic conversion stops.
-      ChangeClipboardChain(Handle, ClipBoardViewerHWnd)
-      ClipBoardViewerHWnd = IntPtr.Zero
+      ChangeClipboardChain(Handle, NextClipBoardViewerHWnd)
+      NextClipBoardViewerHWnd = IntPtr.Zero
     End If
   End Sub
 
   Private Sub CrbFullSim_Click(sender As System.Object, e As System.EventArgs) Handles CrbFull.Click, CrbSim.Click
     If CcbAutoReplace.Visible = False Then
       ' Register once only; a second SetClipboardViewer would break the chain link.
-      If ClipBoardViewerHWnd = IntPtr.Zero Then ClipBoardViewerHWnd = SetClipboardViewer(Handle)
+      If NextClipBoardViewerHWnd = IntPtr.Zero Then NextClipBoardViewerHWnd = SetClipboardViewer(Handle)
       lblMsg.Visible = False
       CcbAutoReplace.Visible = True
     End If

@@ -64,7 +64,7 @@ Public Class CfmMainTests
   ''' The next viewer in the clipboard chain, as the form keeps it.
   ''' </summary>
   Private Shared Function NextViewerOf(f As CfmMain) As IntPtr
-    Return CType(GetType(CfmMain).GetField("ClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), IntPtr)
+    Return CType(GetType(CfmMain).GetField("NextClipBoardViewerHWnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), IntPtr)
   End Function
 
   Private Shared Function ShownForm() As CfmMain
