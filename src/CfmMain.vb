@@ -30,14 +30,12 @@ Public Class CfmMain
         ElseIf CrbSim.Checked = True Then
           P_conv(False)
         End If
-        SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
       ElseIf m.Msg = WM_CHANGECBCHAIN Then
         SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
         If m.WParam = NextClipBoardViewerHWnd Then NextClipBoardViewerHWnd = m.LParam
       End If
-    ElseIf m.Msg = WM_DRAWCLIPBOARD Then
-      SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
     End If
+    If m.Msg = WM_DRAWCLIPBOARD Then SendMessage(NextClipBoardViewerHWnd, m.Msg, m.WParam, m.LParam)
     MyBase.WndProc(m)
   End Sub
 
